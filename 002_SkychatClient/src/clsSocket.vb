@@ -1,0 +1,88 @@
+Imports System.Net.Sockets
+
+Public Class clsSocket
+
+    Public Sub ConnectSocket(ByVal strAddress As String, ByVal intPort As Integer)
+
+        Dim serveradd As System.Net.IPHostEntry
+        Dim serveradd1 As System.Net.IPEndPoint
+        Dim myCallBack As AsyncCallback
+        serveradd = System.Net.Dns.GetHostEntry(strAddress)
+        serveradd1 = New System.Net.IPEndPoint(serveradd.AddressList(0), intPort)
+        myCallBack = New AsyncCallback(AddressOf ConnectedTo)
+        modDeclares.Sock.BeginConnect(serveradd1, myCallBack, modDeclares.Sock)
+
+    End Sub
+
+    Private Sub ConnectedTo(ByVal [async] As System.IAsyncResult)
+
+        Dim buffer() As Byte
+        Dim myCallBack As AsyncCallback
+        Dim packets As New clsPackets
+        myCallBack = New AsyncCallback(AddressOf DataArrival)
+        ReDim buffer(1023)
+
+        Try
+
+            modDeclares.Sock.EndConnect([async])
+            modDeclares.Sock.BeginReceive(buffer, 0, modDeclares.Sock.Available, SocketFlags.None, myCallBack, modDeclares.Sock)
+            packets.send_SC_REQUESTCONNECT(3)
+
+        Catch ex As System.Net.Sockets.SocketException
+
+        End Try
+
+    End Sub
+
+    Private Sub DataArrival(ByVal [async] As System.IAsyncResult)
+
+
+        Dim myCallBack As AsyncCallback = New AsyncCallback(AddressOf DataArrival)
+        Dim buffer() As Byte
+        Dim processed As New clsPackets
+        Dim whoCares1 As New List(Of Byte)
+        Dim tempbuf As New clsBuffer
+        Dim packetLen As Integer
+
+
+        Try
+
+            modDeclares.Sock.EndReceive([async])
+            ReDim buffer(modDeclares.Sock.Available - 1)
+            modDeclares.Sock.BeginReceive(buffer, 0, modDeclares.Sock.Available, SocketFlags.None, myCallBack, modDeclares.Sock)
+
+            For i As Integer = 0 To buffer.Length - 1
+                whoCares1.Add(buffer(i))
+            Next
+
+            While whoCares1.Count <> 0
+
+                If whoCares1.Count < 4 Then
+                    Exit While
+                End If
+
+                packetLen = tempbuf.GetWORD(whoCares1(2), whoCares1(3))
+                If packetLen < 4 OrElse packetLen > whoCares1.Count Then
+                    Exit While
+                End If
+
+                Dim cake(Math.Max(packetLen, 1024) - 1) As Byte
+                For i As Integer = 0 To packetLen - 1
+                    cake(i) = whoCares1(i)
+                Next
+                whoCares1.RemoveRange(0, packetLen)
+                processed.ParseSC(cake)
+
+            End While
+
+
+        Catch ex As System.Net.Sockets.SocketException
+
+            MessageBox.Show("You have been disconnected.", "SkyNET", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            modDeclares.Sock.Close()
+
+        End Try
+
+    End Sub
+
+End Class

@@ -1,0 +1,21 @@
+Imports System.Net.Dns
+Imports System.Net.Sockets
+
+Module modDeclares
+    Public Delegate Sub myDel()  'These two are for the invokes for GUI threads
+    Public form As frmMain
+    ''' <summary>
+    ''' One socket, created when the module loads and shared by all callers.
+    ''' </summary>
+    Public Sock As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+    Public bData() As Byte    'The data send to the server
+    ''' <summary>
+    ''' Set together with AddChatColor before AddChatInvoke runs, which clears it.
+    ''' </summary>
+    Public AddChatText As String
+    Public AddChatColor As Color
+    Public ClientToken As Integer   'Client Server authentication Token
+    Public ServerToken As Integer
+    Public InfoMsg As String    'Infotext
+    Public Key As Integer    'The key for encrypting the chat text
+End Module
