@@ -52,7 +52,7 @@ Public Class clsBuffer
         Dim packet As New MemoryStream
         Dim temp() As Byte
 
-        ReDim temp((buffer.Length + 2))
+        ReDim temp((buffer.Length - 1))
 
         Me.buffer.Seek(0, SeekOrigin.Begin)
         Me.buffer.Read(temp, 0, buffer.Length)

@@ -134,6 +134,7 @@ Public Class clsPackets
 
                 modDeclares.AddChatText = "Error: Failed to enter chat."
                 modDeclares.AddChatColor = Color.IndianRed
+                modDeclares.form.Invoke(New modDeclares.myDel(AddressOf AddChatInvoke))
 
         End Select
 

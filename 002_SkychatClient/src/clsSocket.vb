@@ -49,7 +49,7 @@ Public Class clsSocket
 
             modDeclares.Sock.EndReceive([async])
             ReDim buffer(modDeclares.Sock.Available - 1)
-            modDeclares.Sock.BeginReceive(buffer, 0, modDeclares.Sock.Available, SocketFlags.None, myCallBack, modDeclares.Sock)
+            modDeclares.Sock.Receive(buffer)
 
             For i As Integer = 0 To buffer.Length - 1
                 whoCares1.Add(buffer(i))
@@ -74,6 +74,7 @@ Public Class clsSocket
                 processed.ParseSC(cake)
 
             End While
+            modDeclares.Sock.BeginReceive(buffer, 0, 0, SocketFlags.None, myCallBack, modDeclares.Sock)
 
 
         Catch ex As System.Net.Sockets.SocketException

@@ -9,7 +9,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         form = Me
-        sockClass.ConnectSocket("chatserver.example", 9732)
+        sockClass.ConnectSocket(My.Settings.Server, 9732)
         txtUser.Text = My.Settings.Username
         txtPass.Text = My.Settings.Password
 

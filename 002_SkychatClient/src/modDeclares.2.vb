@@ -1,7 +1,7 @@
 Imports System.Net.Dns
 Imports System.Net.Sockets
 
-Module modDeclares
+Partial Module modDeclares
     Public Delegate Sub myDel()  'These two are for the invokes for GUI threads
     Public form As frmMain
     ''' <summary>
@@ -17,5 +17,4 @@ Module modDeclares
     Public ClientToken As Integer   'Client Server authentication Token
     Public ServerToken As Integer
     Public InfoMsg As String    'Infotext
-    Public Key As Integer    'The key for encrypting the chat text
 End Module

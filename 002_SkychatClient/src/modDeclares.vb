@@ -1,7 +1,5 @@
 Imports System.Net.Sockets
-Module modDeclares
-    Public form As frmMain
-    Public Sock As clsSocket
+Partial Module modDeclares
     Public PacketBuffer As clsBuffer
     Public DestPacket As clsBuffer
     Public Receiveddata() As Byte

@@ -8,15 +8,20 @@ Module modFunctions
         'To add a colored text (so a text in a specific color), a plain string with the color is needed
         'Also, after adding the text, the offset (the selection in the text) must be set to the end of the textbox
 
+        ' Mono colours only selected text, so each piece is selected again once inserted.
+        Dim iStart As Integer
         With form.rtbChat
             'Start at the end of the string
             .SelectionStart = Len(.Text)
+            iStart = .SelectionStart
             ' A zero length makes SelectedText insert at the end instead of replacing text.
             .SelectionLength = 0
 
             'Darkgrey date&time
             .SelectionColor = Color.DarkGray
             .SelectedText = "[" & TimeOfDay & "] "
+            .Select(iStart, Len(.Text) - iStart)
+            .SelectionColor = Color.DarkGray
 
             'Reset selection to end of string
             .SelectionStart = Len(.Text)
@@ -29,12 +34,15 @@ Module modFunctions
             With form.rtbChat
                 'Start at the end of the string
                 .SelectionStart = Len(.Text)
+                iStart = .SelectionStart
                 .SelectionLength = 0
                 .SelectionColor = saElements(iCount)
                 ' True is -1 in VB, so -2 * True gives 2 and appends CrLf only after the last
                 ' pair's text. Otherwise Left$ takes 0 characters. With four elements UBound is 3,
                 ' so iCount 2 ends the line and iCount 0 doesn't.
                 .SelectedText = saElements(iCount + 1) & Left$(ControlChars.CrLf, -2 * (iCount + 1 = UBound(saElements)))
+                .Select(iStart, Len(.Text) - iStart)
+                .SelectionColor = saElements(iCount)
                 'Reset selection to end of string
                 .SelectionStart = Len(.Text)
             End With
