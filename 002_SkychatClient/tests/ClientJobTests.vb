@@ -199,9 +199,16 @@ Public Class ClientJobTests
     <Fact>
     Public Sub ResetConnectionShowsTheDisconnectMessageAndKeepsUnsentText()
         Using peer = Connected()
+            Dim client = modDeclares.Sock
             peer.Sock.LingerState = New LingerOption(True, 0)
             Assert.Equal("You have been disconnected.", Peer.MessageDuring(AddressOf peer.Sock.Close))
-            Peer.Pump(Function() Not modDeclares.Sock.Connected)
+            Peer.Pump(Function()
+                          Try
+                              Return client.Available < 0
+                          Catch ex As ObjectDisposedException
+                              Return True
+                          End Try
+                      End Function)
             peer.Form.txtSend.Text = "unsent"
             PressEnter(peer)
             Assert.Equal("unsent", peer.Form.txtSend.Text)

@@ -77,8 +77,8 @@ Friend NotInheritable Class Peer
                 Do While text Is Nothing
                     Try
                         For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
-                            text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box))
                             box.BeginInvoke(New Action(AddressOf box.Close))
+                            text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box))
                         Next
                     Catch ex As InvalidOperationException
                     End Try
