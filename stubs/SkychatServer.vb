@@ -15,7 +15,6 @@ Module SkychatServer
         Public ClientToken As Integer
         Public ServerToken As Integer
         Public Name As String
-        Public InChat As Boolean
         Public Announced As Boolean
         Public Ping As Integer
     End Class
@@ -108,7 +107,6 @@ Module SkychatServer
                     Return
                 End If
                 Send(user, 3, {0})
-                user.InChat = True
                 Channel.Add(user)
                 Send(user, 5, ChatEvent(6, user, ChannelName))
                 For Each other In Channel
@@ -118,10 +116,10 @@ Module SkychatServer
                 Send(user, 8, BitConverter.GetBytes(Environment.TickCount))
             Case 4 'chat line
                 Dim text = ReadCString(packet)
-                If user.InChat Then ToChannel(ChatEvent(4, user, text))
+                If Channel.Contains(user) Then ToChannel(ChatEvent(4, user, text))
             Case 8 'ping echo; the first one in the channel tells the others of the newcomer
                 user.Ping = Environment.TickCount - packet.ReadInt32()
-                If user.InChat AndAlso Not user.Announced Then
+                If Channel.Contains(user) AndAlso Not user.Announced Then
                     user.Announced = True
                     For Each other In Channel.Where(Function(c) c IsNot user)
                         Send(other, 5, ChatEvent(1, user, ""))
