@@ -76,7 +76,7 @@ Public Class clsPackets
                 modDeclares.form.lvchannel.Columns.Item(1).Text = "[" & modDeclares.form.lvchannel.Items.Count & "]"
                 modFunctions.AddChat(Color.SeaGreen, "-- " & user & " has entered the channel.")
             Case 2 'user left
-                modDeclares.form.lvchannel.Items.Remove(modDeclares.form.lvchannel.FindItemWithText(user))
+                modDeclares.form.lvchannel.Items.Remove(modDeclares.form.lvchannel.FindItemWithText(user, False, 0, False))
                 modDeclares.form.lvchannel.Columns.Item(1).Text = "[" & modDeclares.form.lvchannel.Items.Count & "]"
                 modFunctions.AddChat(Color.DarkGray, "-- " & user & " has left the channel.")
             Case 3 'user flags

@@ -30,6 +30,8 @@ Public Class clsSocket
 
         Catch ex As System.Net.Sockets.SocketException
 
+            MessageBox.Show("Could not connect to the server.", "SkyNET", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
         End Try
 
     End Sub
@@ -40,7 +42,8 @@ Public Class clsSocket
         Dim myCallBack As AsyncCallback = New AsyncCallback(AddressOf DataArrival)
         Dim buffer() As Byte
         Dim processed As New clsPackets
-        Dim whoCares1 As New List(Of Byte)
+        ' Static: the bytes of a packet that is not yet whole wait here for the next receive.
+        Static whoCares1 As New List(Of Byte)
         Dim tempbuf As New clsBuffer
         Dim packetLen As Integer
 
@@ -48,6 +51,8 @@ Public Class clsSocket
         Try
 
             modDeclares.Sock.EndReceive([async])
+            ' The zero-byte receive ends with nothing to read only when the server has closed.
+            If modDeclares.Sock.Available = 0 Then Throw New SocketException(SocketError.ConnectionReset)
             ReDim buffer(modDeclares.Sock.Available - 1)
             modDeclares.Sock.Receive(buffer)
 

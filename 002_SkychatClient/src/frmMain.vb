@@ -11,7 +11,14 @@ Public Class frmMain
         form = Me
         sockClass.ConnectSocket(My.Settings.Server, 9732)
         txtUser.Text = My.Settings.Username
-        txtPass.Text = My.Settings.Password
+        ' The password is kept encrypted for this user; one saved in plain text before still loads.
+        Try
+            txtPass.Text = System.Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(My.Settings.Password), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As FormatException
+            txtPass.Text = My.Settings.Password
+        Catch ex As CryptographicException
+            txtPass.Text = My.Settings.Password
+        End Try
 
     End Sub
 
@@ -41,10 +48,11 @@ Public Class frmMain
         End If
         lblInfo.Text = "Logging in..."
         Packets.send_SC_LOGIN(txtUser.Text, txtPass.Text, 1)
-        ' Credentials are saved whenever the box is checked, right after the login packet is sent.
+        ' Credentials are saved whenever the box is checked, right after the login packet is sent,
+        ' the password encrypted for this user.
         If chkRemember.Checked = True Then
             My.Settings.Username = txtUser.Text
-            My.Settings.Password = txtPass.Text
+            My.Settings.Password = Convert.ToBase64String(ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(txtPass.Text), Nothing, DataProtectionScope.CurrentUser))
             My.Settings.Save()
 
         End If

@@ -41,6 +41,10 @@ Public Class ClientJobTests
             Assert.Contains("outdated server specs", Peer.MessageDuring(Sub() peer.Send(1, CByte(0))))
             Assert.False(peer.Form.txtKey.Enabled)
         End Using
+        modDeclares.Sock = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
+        Using form As New frmMain
+            Assert.Equal("Could not connect to the server.", Peer.MessageDuring(AddressOf form.Show))
+        End Using
     End Sub
 
     <Fact>
@@ -62,7 +66,10 @@ Public Class ClientJobTests
         End Using
         settings.Reload()
         Assert.Equal("bob", settings.Username)
-        Assert.Equal("hunter2", settings.Password)
+        Assert.DoesNotContain("hunter2", settings.Password)
+        Using peer = Connected(0)
+            Assert.Equal("hunter2", peer.Form.txtPass.Text)
+        End Using
     End Sub
 
     <Fact>
@@ -140,8 +147,12 @@ Public Class ClientJobTests
             chatEvent(8, 0, "gina", "psst")
             chatEvent(9, 0, "gina", "psst back")
             chatEvent(10, 0, "", "you are muted")
-            peer.Send(10, "Welcome to Skychat")
             Dim chat = peer.Form.rtbChat
+            Peer.Pump(Function() chat.Text.Contains("you are muted"))
+            Dim news = Peer.Payload(CByte(23), CByte(10), CShort(23), "Welcome to Skychat")
+            peer.Sock.Send(news, 6, SocketFlags.None)
+            Thread.Sleep(100)
+            peer.Sock.Send(news.Skip(6).ToArray())
             Peer.Pump(Function() chat.Text.Contains("Welcome to Skychat"))
             Dim channel = peer.Form.lvchannel
             Assert.Equal("Lobby", channel.Columns(0).Text)
@@ -197,7 +208,10 @@ Public Class ClientJobTests
     End Sub
 
     <Fact>
-    Public Sub ResetConnectionShowsTheDisconnectMessageAndKeepsUnsentText()
+    Public Sub ClosedOrResetConnectionShowsTheDisconnectMessageAndKeepsUnsentText()
+        Using peer = Connected()
+            Assert.Equal("You have been disconnected.", Peer.MessageDuring(AddressOf peer.Sock.Close))
+        End Using
         Using peer = Connected()
             Dim client = modDeclares.Sock
             peer.Sock.LingerState = New LingerOption(True, 0)
