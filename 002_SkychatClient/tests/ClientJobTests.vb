@@ -40,6 +40,9 @@ Public Class ClientJobTests
             peer.Receive(1)
             Assert.Contains("outdated server specs", Peer.MessageDuring(Sub() peer.Send(1, CByte(0))))
             Assert.False(peer.Form.txtKey.Enabled)
+            ' Once the box is closed the client reads on; a ping's echo shows it has.
+            peer.Send(8, 5)
+            peer.Receive(8)
         End Using
         modDeclares.Sock = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
         Using form As New frmMain
@@ -209,24 +212,23 @@ Public Class ClientJobTests
 
     <Fact>
     Public Sub ClosedOrResetConnectionShowsTheDisconnectMessageAndKeepsUnsentText()
-        Using peer = Connected()
-            Assert.Equal("You have been disconnected.", Peer.MessageDuring(AddressOf peer.Sock.Close))
-        End Using
-        Using peer = Connected()
-            Dim client = modDeclares.Sock
-            peer.Sock.LingerState = New LingerOption(True, 0)
-            Assert.Equal("You have been disconnected.", Peer.MessageDuring(AddressOf peer.Sock.Close))
-            Peer.Pump(Function()
-                          Try
-                              Return client.Available < 0
-                          Catch ex As ObjectDisposedException
-                              Return True
-                          End Try
-                      End Function)
-            peer.Form.txtSend.Text = "unsent"
-            PressEnter(peer)
-            Assert.Equal("unsent", peer.Form.txtSend.Text)
-        End Using
+        For Each abortive In {False, True}
+            Using peer = Connected()
+                Dim client = modDeclares.Sock
+                If abortive Then peer.Sock.LingerState = New LingerOption(True, 0)
+                Assert.Equal("You have been disconnected.", Peer.MessageDuring(AddressOf peer.Sock.Close))
+                Peer.Pump(Function()
+                              Try
+                                  Return client.Available < 0
+                              Catch ex As ObjectDisposedException
+                                  Return True
+                              End Try
+                          End Function)
+                peer.Form.txtSend.Text = "unsent"
+                PressEnter(peer)
+                Assert.Equal("unsent", peer.Form.txtSend.Text)
+            End Using
+        Next
     End Sub
 
 End Class
