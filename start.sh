@@ -5,7 +5,7 @@
 set -e
 cd "$(dirname "$0")"
 dotnet build -v q -nologo stubs/SkychatServer.vbproj -o build/server
-dotnet build -v q -nologo 002_SkychatClient/src/SkychatClient.vbproj -o build/client
+dotnet build -v q -nologo SkychatClient/src/SkychatClient.vbproj -o build/client
 sed -i 's|<value>chatserver.example</value>|<value>127.0.0.1</value>|' build/client/SkychatClient.exe.config
 if ! (exec 3<>/dev/tcp/127.0.0.1/9732) 2>/dev/null; then
   mono build/server/SkychatServer.exe "$@" &
