@@ -47,8 +47,8 @@ Public Class clsPackets
         Dim buffer As New clsBuffer
         buffer.SCReader(bData)
 
-        Dim Event1 As Integer
-        Event1 = buffer.ReadByte
+        Dim chatEvent As Integer
+        chatEvent = buffer.ReadByte
 
         Dim flags As Integer
         flags = buffer.ReadInt32
@@ -61,7 +61,7 @@ Public Class clsPackets
         user = buffer.ReadCString
         text = buffer.ReadCString
 
-        Select Case Event1
+        Select Case chatEvent
             Case 0 'user
                 lvi = modDeclares.form.lvchannel.Items.Add(user, 0)
                 lvi.SubItems.Add(Convert.ToString(ping) & "ms")
@@ -275,16 +275,16 @@ Public Class clsPackets
         Dim buffer As New clsBuffer
         buffer.SCReader(Data)
 
-        Dim whichServer As Integer
-        Dim whichVersion As Integer
-        whichServer = buffer.ReadByte()
+        Dim versionAccepted As Integer
+        Dim authkeyEnabled As Integer
+        versionAccepted = buffer.ReadByte()
 
-        Select Case whichServer
+        Select Case versionAccepted
             Case 1 'accepted server
-                whichVersion = buffer.ReadByte
+                authkeyEnabled = buffer.ReadByte
 
                 Dim myInvoke As New modDeclares.myDel(AddressOf modFunctions.AUTHKEY)
-                If whichVersion = 1 Then
+                If authkeyEnabled = 1 Then
                     modDeclares.form.Invoke(myInvoke)
                 End If
 

@@ -4,13 +4,13 @@ Public Class clsSocket
 
     Public Sub ConnectSocket(ByVal strAddress As String, ByVal intPort As Integer)
 
-        Dim serveradd As System.Net.IPHostEntry
-        Dim serveradd1 As System.Net.IPEndPoint
+        Dim serverHost As System.Net.IPHostEntry
+        Dim serverEndPoint As System.Net.IPEndPoint
         Dim myCallBack As AsyncCallback
-        serveradd = System.Net.Dns.GetHostEntry(strAddress)
-        serveradd1 = New System.Net.IPEndPoint(serveradd.AddressList(0), intPort)
+        serverHost = System.Net.Dns.GetHostEntry(strAddress)
+        serverEndPoint = New System.Net.IPEndPoint(serverHost.AddressList(0), intPort)
         myCallBack = New AsyncCallback(AddressOf ConnectedTo)
-        modDeclares.Sock.BeginConnect(serveradd1, myCallBack, modDeclares.Sock)
+        modDeclares.Sock.BeginConnect(serverEndPoint, myCallBack, modDeclares.Sock)
 
     End Sub
 
@@ -41,9 +41,9 @@ Public Class clsSocket
 
         Dim myCallBack As AsyncCallback = New AsyncCallback(AddressOf DataArrival)
         Dim buffer() As Byte
-        Dim processed As New clsPackets
+        Dim packets As New clsPackets
         ' Static: the bytes of a packet that is not yet whole wait here for the next receive.
-        Static whoCares1 As New List(Of Byte)
+        Static pendingBytes As New List(Of Byte)
         Dim tempbuf As New clsBuffer
         Dim packetLen As Integer
 
@@ -57,26 +57,26 @@ Public Class clsSocket
             modDeclares.Sock.Receive(buffer)
 
             For i As Integer = 0 To buffer.Length - 1
-                whoCares1.Add(buffer(i))
+                pendingBytes.Add(buffer(i))
             Next
 
-            While whoCares1.Count <> 0
+            While pendingBytes.Count <> 0
 
-                If whoCares1.Count < 4 Then
+                If pendingBytes.Count < 4 Then
                     Exit While
                 End If
 
-                packetLen = tempbuf.GetWORD(whoCares1(2), whoCares1(3))
-                If packetLen < 4 OrElse packetLen > whoCares1.Count Then
+                packetLen = tempbuf.GetWORD(pendingBytes(2), pendingBytes(3))
+                If packetLen < 4 OrElse packetLen > pendingBytes.Count Then
                     Exit While
                 End If
 
-                Dim cake(Math.Max(packetLen, 1024) - 1) As Byte
+                Dim packet(Math.Max(packetLen, 1024) - 1) As Byte
                 For i As Integer = 0 To packetLen - 1
-                    cake(i) = whoCares1(i)
+                    packet(i) = pendingBytes(i)
                 Next
-                whoCares1.RemoveRange(0, packetLen)
-                processed.ParseSC(cake)
+                pendingBytes.RemoveRange(0, packetLen)
+                packets.ParseSC(packet)
 
             End While
             modDeclares.Sock.BeginReceive(buffer, 0, 0, SocketFlags.None, myCallBack, modDeclares.Sock)
