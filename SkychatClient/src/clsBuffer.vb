@@ -8,7 +8,7 @@ Public Class clsBuffer
     Public Sub InsertCString(ByVal strData As String)
 
         Me.buffer.Write(System.Text.Encoding.ASCII.GetBytes(strData), 0, strData.Length)
-        Me.buffer.WriteByte(Convert.ToByte(0))
+        Me.buffer.WriteByte(0)
 
     End Sub
 
@@ -41,8 +41,8 @@ Public Class clsBuffer
         Dim intChar2 As Integer = bytByte2
         Dim intWord As Integer
 
-        intWord = (Convert.ToInt32(Convert.ToChar(intChar2))) << 8
-        intWord += (Convert.ToInt32(Convert.ToChar(intChar1)))
+        intWord = intChar2 << 8
+        intWord += intChar1
 
         Return intWord
     End Function
@@ -90,8 +90,8 @@ Public Class clsBuffer
         Dim str As String = ""
 
         For i As Integer = 0 To reader.Length - 1
-            str += Convert.ToString(Convert.ToChar(reader.ReadByte))
-            If str.Substring(i, 1) = Convert.ToString(Convert.ToChar(0)) Then
+            str += Convert.ToChar(reader.ReadByte)
+            If str.Substring(i, 1) = ControlChars.NullChar Then
                 str = str.Substring(0, str.Length - 1)
                 Return str
             End If
@@ -112,12 +112,12 @@ Public Class clsBuffer
 
     Public Function ReadInt16() As Integer
 
-        Dim bytFirstByte As Byte = Convert.ToByte(reader.ReadByte)
-        Dim bytSecondByte As Byte = Convert.ToByte(reader.ReadByte)
+        Dim bytFirstByte As Byte = reader.ReadByte
+        Dim bytSecondByte As Byte = reader.ReadByte
         Dim shtWord As Integer
 
-        shtWord = (Convert.ToInt32(Convert.ToChar(bytSecondByte))) << 8
-        shtWord += (Convert.ToInt32(Convert.ToChar(bytFirstByte)))
+        shtWord = CInt(bytSecondByte) << 8
+        shtWord += bytFirstByte
 
         Return shtWord
 
@@ -125,16 +125,16 @@ Public Class clsBuffer
 
     Public Function ReadInt32() As Integer
 
-        Dim bytFirstByte As Byte = Convert.ToByte(reader.ReadByte)
-        Dim bytSecondByte As Byte = Convert.ToByte(reader.ReadByte)
-        Dim bytThirdByte As Byte = Convert.ToByte(reader.ReadByte)
-        Dim bytFourthByte As Byte = Convert.ToByte(reader.ReadByte)
+        Dim bytFirstByte As Byte = reader.ReadByte
+        Dim bytSecondByte As Byte = reader.ReadByte
+        Dim bytThirdByte As Byte = reader.ReadByte
+        Dim bytFourthByte As Byte = reader.ReadByte
         Dim intDWord As Integer
 
-        intDWord = (Convert.ToInt32(Convert.ToChar(bytFourthByte))) << 24
-        intDWord += (Convert.ToInt32(Convert.ToChar(bytThirdByte))) << 16
-        intDWord += (Convert.ToInt32(Convert.ToChar(bytSecondByte))) << 8
-        intDWord += (Convert.ToInt32(Convert.ToChar(bytFirstByte)))
+        intDWord = CInt(bytFourthByte) << 24
+        intDWord += CInt(bytThirdByte) << 16
+        intDWord += CInt(bytSecondByte) << 8
+        intDWord += bytFirstByte
 
         Return intDWord
 

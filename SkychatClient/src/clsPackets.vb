@@ -18,8 +18,6 @@ Public Class clsPackets
 
     Private Sub recv_SC_CHATEVENT(ByVal Data As Byte())
 
-        modDeclares.bData = Nothing
-
         modDeclares.bData = Data
 
         Dim myInvoke As New modDeclares.myDel(AddressOf CHATEVENTInvoke)
@@ -64,15 +62,13 @@ Public Class clsPackets
         Select Case chatEvent
             Case 0 'user
                 lvi = modDeclares.form.lvchannel.Items.Add(user, 0)
-                lvi.SubItems.Add(Convert.ToString(ping) & "ms")
+                lvi.SubItems.Add(ping & "ms")
                 lvi = Nothing
                 modDeclares.form.lvchannel.Columns.Item(1).Text = "[" & modDeclares.form.lvchannel.Items.Count & "]"
             Case 1 'user joined
-                Dim lvi1 As ListViewItem
-
-                lvi1 = modDeclares.form.lvchannel.Items.Add(user, user, 0)
-                lvi1.SubItems.Add(Convert.ToString(ping) & "ms")
-                lvi1 = Nothing
+                lvi = modDeclares.form.lvchannel.Items.Add(user, user, 0)
+                lvi.SubItems.Add(ping & "ms")
+                lvi = Nothing
                 modDeclares.form.lvchannel.Columns.Item(1).Text = "[" & modDeclares.form.lvchannel.Items.Count & "]"
                 modFunctions.AddChat(Color.SeaGreen, "-- " & user & " has entered the channel.")
             Case 2 'user left
@@ -141,7 +137,7 @@ Public Class clsPackets
     End Sub
 
 
-    Public Sub send_SC_CREATEACCOUNT(ByVal strAccount As String, ByVal strPassword As String, Optional ByVal AUTHKEY As Integer = 0000)
+    Public Sub send_SC_CREATEACCOUNT(ByVal strAccount As String, ByVal strPassword As String, Optional ByVal AUTHKEY As Integer = 0)
 
         Dim buffer As New clsBuffer
         Dim libHash As New libHash.libHash
