@@ -26,7 +26,7 @@ Public Class frmMain
 
         ' Enter sends the line; when not connected the text stays and the keystroke is not marked
         ' handled.
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             If Sock.Connected Then
                 Dim Packets As New clsPackets
                 Call Packets.send_SC_CHATSEND(txtSend.Text)

@@ -8,7 +8,7 @@ Partial Module modDeclares
     ''' One socket, created when the module loads and shared by all callers.
     ''' </summary>
     Public Sock As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-    Public bData() As Byte    'The data send to the server
+    Public bData() As Byte    'The chat event packet, handed to the GUI thread
     ''' <summary>
     ''' Set together with AddChatColor before AddChatInvoke runs, which clears it.
     ''' </summary>

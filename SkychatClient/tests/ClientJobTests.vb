@@ -22,7 +22,7 @@ Public Class ClientJobTests
     End Sub
 
     Private Shared Sub PressEnter(peer As Peer)
-        Peer.Raise(peer.Form.txtSend, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
+        Peer.Raise(peer.Form.txtSend, "OnKeyPress", New KeyPressEventArgs(ControlChars.Cr))
     End Sub
 
     Private Shared Function ColorOf(box As RichTextBox, text As String) As Color
